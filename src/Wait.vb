@@ -1,0 +1,3 @@
+Public Class Wait
+
+End Class
