@@ -39,6 +39,61 @@ Public Class ConfigForm
         End Get
     End Property
 
+    Private Sub ConfigForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+        Dim myTextArr() As String
+        Dim StartPosition As Drawing.Point
+        Dim ID As Integer
+
+        PluginMain.bInConfig = True
+        UC.Disablejog(True)
+
+        ' Both positions are stored by btnClose as "X,Y" and read back the way PluginForm_Load
+        ' reads MainWindowPos. Manual start position keeps Mono from centring the window after Load.
+        myTextArr = UC.Readkey("UCCNC_USBLED_config", "ConfigWindowPos", "0,0").Split(",")
+        StartPosition = New Drawing.Point(Convert.ToInt32(myTextArr(0)), Convert.ToInt32(myTextArr(1)))
+        If Screen.PrimaryScreen.WorkingArea.Contains(StartPosition) Then
+            Me.StartPosition = FormStartPosition.Manual
+            Me.Location = StartPosition
+        End If
+        myTextArr = UC.Readkey("UCCNC_USBLED_config", "HelpWindowPos", "0,0").Split(",")
+        HelpWindowPos = New Drawing.Point(Convert.ToInt32(myTextArr(0)), Convert.ToInt32(myTextArr(1)))
+
+        ' The names stand in the order of aiDeviceType, which SelectedIndex indexes.
+        cmbDevice.Items.AddRange(UCCNCplugin.asDeviceName)
+
+        ReDim aFields(PluginMain.ctrRows * PluginMain.ctrCols - 1)
+        ReDim aInvert(PluginMain.ctrRows * PluginMain.ctrCols - 1)
+        ReDim aFlash(PluginMain.ctrRows * PluginMain.ctrCols - 1)
+        ReDim aSaveLED(PluginMain.ctrRows * PluginMain.ctrCols - 1)
+        ReDim aSaveInvert(PluginMain.ctrRows - 1)
+        ReDim aSaveFlash(PluginMain.ctrRows - 1)
+        ' Column c stands under the designer's "Bit 7-c", "Inv" and "Fls" headers (98 px apart) and
+        ' row r level with its row label (26 px apart), wherever the form's scaling put them.
+        Dim ColPitch As Integer = Label6.Left - Label5.Left
+        Dim RowPitch As Integer = lbRow1.Top - lbRow0.Top
+        For r As Integer = 0 To PluginMain.ctrRows - 1
+            For c As Integer = 0 To PluginMain.ctrCols - 1
+                ID = r * PluginMain.ctrCols + c
+                aFields(ID) = New NumericUpDown With {.Location = New Drawing.Point(Label5.Left + c * ColPitch, lbRow0.Top - 3 + r * RowPitch), .Width = Label14.Left - Label5.Left - 2, .Maximum = UCCNCplugin.MaxLED, .Tag = ID}
+                aInvert(ID) = New CheckBox With {.Location = New Drawing.Point(Label14.Left + c * ColPitch, lbRow0.Top + r * RowPitch), .Size = New Drawing.Size(15, 14)}
+                aFlash(ID) = New CheckBox With {.Location = New Drawing.Point(Label1.Left + c * ColPitch, lbRow0.Top + r * RowPitch), .Size = New Drawing.Size(15, 14)}
+                AddHandler aFields(ID).ValueChanged, AddressOf FieldChanged
+                AddHandler aFields(ID).DoubleClick, AddressOf FieldDoubleClick
+                If Type.GetType("Mono.Runtime") IsNot Nothing Then
+                    ' Mono raises no DoubleClick on a NumericUpDown: its text box's is handed on.
+                    AddHandler aFields(ID).Controls.OfType(Of TextBox).First.DoubleClick, Sub(s As Object, ev As EventArgs) FieldDoubleClick(CType(s, Control).Parent, ev)
+                End If
+                AddHandler aInvert(ID).CheckedChanged, AddressOf FieldChanged
+                AddHandler aFlash(ID).CheckedChanged, AddressOf FieldChanged
+                Controls.AddRange({aFields(ID), aInvert(ID), aFlash(ID)})
+            Next
+        Next
+
+        DevChanged()
+        LoadFields()
+        FormIsLoading = False
+    End Sub
+
     Public Sub DevChanged()
         ' The device type can be changed only while no USB panel is connected.
         cmbDevice.Enabled = Not PluginMain.USBConnected
