@@ -132,7 +132,7 @@ Public Class PluginForm
 
     Public Sub OnPlugged(ByVal pHandle As Integer)
 
-        If ((HIDDLLInterface.hidGetVendorID(pHandle) = &HDAD) And (HIDDLLInterface.hidGetProductID(pHandle) = 2)) Then 'VendorID = 3493, ProductID = 2
+        If ((HIDDLLInterface.hidGetVendorID(pHandle) = &HDA5) And (HIDDLLInterface.hidGetProductID(pHandle) = 2)) Then 'VendorID = 3493, ProductID = 2
             tmrHide.Enabled = True
             tmrHide.Start()
             Me.Show()
@@ -142,9 +142,9 @@ Public Class PluginForm
     End Sub
     Public Sub OnUnplugged(ByVal pHandle As Integer)
 
-        If ((HIDDLLInterface.hidGetVendorID(pHandle) = &HDAD) And (HIDDLLInterface.hidGetProductID(pHandle) = 2)) Then 'VendorID = 3493, ProductID = 2
+        If ((HIDDLLInterface.hidGetVendorID(pHandle) = &HDA5) And (HIDDLLInterface.hidGetProductID(pHandle) = 2)) Then 'VendorID = 3493, ProductID = 2
             ' Turns off read notification for the panel's handle once it is removed.
-            HIDDLLInterface.hidSetReadNotify(HIDDLLInterface.hidGetHandle(&HDAD, 2), False)
+            HIDDLLInterface.hidSetReadNotify(HIDDLLInterface.hidGetHandle(&HDA5, 2), False)
             tmrHide.Enabled = True
             tmrHide.Start()
             Me.Show()
