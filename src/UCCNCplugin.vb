@@ -372,12 +372,10 @@ Public Class UCCNCplugin
                                     BufferOut(1) = 129 'DeviceCode for PIC18Fx550
                                 End If
                                 WriteHIDData()
-                            Case 2
-
                             ' For the same FullInvert setting, mode 4 sends the opposite code to
                             ' mode 5: 130 instead of 129 when FullInvert is off. USB_Close makes
-                            ' the same choice as mode 4.
-                            Case 4
+                            ' the same choice as mode 4, and so does All OFF (mode 2).
+                            Case 2, 4
                                 If FullInvert Then
                                     BufferOut(1) = 129 'DeviceCode for PIC18Fx550
                                 Else
