@@ -36,6 +36,14 @@ Friend Class HostRun
         Next
     End Sub
 
+    ' Host loops about every 20 ms, as the host's timer runs them, until Done; 10 s at most.
+    Public Sub LoopUntil(ByVal Done As Func(Of Boolean))
+        Dim sw As Stopwatch = Stopwatch.StartNew()
+        Do Until Done() OrElse sw.ElapsedMilliseconds > 10000
+            Loops(1, 20)
+        Loop
+    End Sub
+
     ' Loops until the start-up show is over and the panel's controls are unlocked.
     Public Sub Started()
         Loops(60)

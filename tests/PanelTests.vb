@@ -157,15 +157,15 @@ Public Class PanelTests
             host.UC.Ypos = -2
             host.UC.Apos = 90
             host.Started()
-            host.Loops(60, 20)
+            host.LoopUntil(Function() host.BoardOutput.Contains("|A:   90.0000"))
             Assert.Contains("PIC18F2550 Direct port mode + I2C", host.Log)
             Assert.Contains("Discovery: YNNNNNNN OK", host.Log)
             Assert.Contains("|X:    1.5000        |" & vbLf & "|Y:   -2.0000        |" & vbLf & "|Z:    0.0000        |" & vbLf & "|A:   90.0000        |", host.BoardOutput)
             host.UC.Zpos = 0.25
-            host.Loops(4, 20)
+            host.Loops(4)
             Assert.Contains("|Z:    0.2500        |", host.BoardOutput)
             HIDDLLInterface.SetKeypad(5)
-            host.Loops(20, 20)
+            host.LoopUntil(Function() host.Log.Contains("GPIOA"))
             HIDDLLInterface.SetKeypad(0)
             Assert.Contains("GPIOA: 5", host.Log)
         End Using
@@ -175,7 +175,7 @@ Public Class PanelTests
     Public Sub ShutdownStoresSettingsAndSwitchesBoardOff()
         Using host As New HostRun(35)
             host.Started()
-            host.Loops(60, 20)
+            host.LoopUntil(Function() host.BoardOutput.Contains("|A:"))
             host.Shutdown()
             Dim profile As String = host.Profile()
             Assert.Contains("[Plugins_callstartup]" & vbLf & "UCCNC_USBLED.dll=True", profile)
