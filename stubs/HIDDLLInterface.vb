@@ -20,7 +20,7 @@ Public Module HIDDLLInterface
     Private Reply() As Byte             'The report that hidRead hands over
     Private LastPorts As String = ""
     Private LastLCD As String = ""
-    Private LCDText() As String = {Space(20), Space(20), Space(20), Space(20)}
+    Private LCDText() As String = BlankLCD()
     Private LCDOn As Boolean = False
 
     Public Sub ConnectToHID(ByVal form As PluginForm)
@@ -74,7 +74,7 @@ Public Module HIDDLLInterface
                 Answer(&HA0, b(2), IIf(b(2) = ExpanderAddress, 1, 0))
             Case 176 To 180
                 If b(1) = 176 Or b(1) = 178 Then
-                    LCDText = New String() {Space(20), Space(20), Space(20), Space(20)}
+                    LCDText = BlankLCD()
                     LCDOn = True
                 ElseIf b(1) = 177 Then
                     LCDOn = False
@@ -98,7 +98,7 @@ Public Module HIDDLLInterface
         ReadNotify = False
         LastPorts = ""
         LastLCD = ""
-        LCDText = New String() {Space(20), Space(20), Space(20), Space(20)}
+        LCDText = BlankLCD()
         LCDOn = False
         Dim h As Integer = BoardHandle
         Post(Sub() USBForm.OnPlugged(h))
@@ -165,6 +165,10 @@ Public Module HIDDLLInterface
             col += 1
         Next
     End Sub
+
+    Private Function BlankLCD() As String()
+        Return Enumerable.Repeat(Space(20), 4).ToArray()
+    End Function
 
     Private Sub ShowLCD()
         Dim text As String = "Board LCD: off"
