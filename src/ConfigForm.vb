@@ -312,7 +312,9 @@ Public Class ConfigForm
     End Sub
 
     Private Sub cmbDevice_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbDevice.SelectedIndexChanged
-        If (FormIsLoading) Then
+        ' DevChanged selects the current device type, or no entry (-1) for an unknown one; only a
+        ' user's choice of another type is acted on.
+        If (FormIsLoading) OrElse (cmbDevice.SelectedIndex = -1) OrElse (UCCNCplugin.aiDeviceType(cmbDevice.SelectedIndex) = PluginMain.DeviceType) Then
             Exit Sub
         End If
 

@@ -56,7 +56,8 @@ Public Class ConfigTests
         End Using
     End Sub
 
-    ' With no board attached the device type is chosen in the window, and the panel follows it.
+    ' With no board attached the device type is chosen in the window, and the panel follows it. A
+    ' board of a type the list lacks, plugged in then, leaves no type chosen.
     <Fact>
     Public Sub DeviceTypeChosenWithoutBoard()
         Using host As New HostRun(0)
@@ -71,6 +72,11 @@ Public Class ConfigTests
             Assert.Equal("Port E", cfg.lbRow4.Text)
             Assert.True(PluginForm.aLEDs(39).Visible)
             Assert.True(HostRun.Field(39).Visible)
+            HIDDLLInterface.Plug(99)
+            host.Loops(3)
+            Assert.Contains("UNKNOWN device!", host.Log)
+            Assert.Equal(-1, cfg.cmbDevice.SelectedIndex)
+            Assert.Equal("Line 4", cfg.lbRow4.Text)
         End Using
     End Sub
 
