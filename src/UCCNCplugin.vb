@@ -964,10 +964,12 @@ Public Class UCCNCplugin
     End Sub
 
     Public Shared Function d2s(ByVal value As Double, ByVal Decimals As Integer) As String
-        ' DO NOT CHANGE THIS, BECAUSE IT MAKES THIS WAY
+        ' The same text on every system: "." before the decimals and no thousands separator, which
+        ' would make 1234.5 ten characters, one more than the LCD field.
         Dim nfi As System.Globalization.NumberFormatInfo = New System.Globalization.CultureInfo("en-US", False).NumberFormat
         nfi.NumberDecimalDigits = Decimals
         nfi.NumberDecimalSeparator = "."
+        nfi.NumberGroupSeparator = ""
 
         d2s = value.ToString("N", nfi)
     End Function
@@ -1150,20 +1152,32 @@ Public Class UCCNCplugin
                 WriteI2CHIDData()
                 I2CGetReady()
 
-                ' Bytes 1 and 4..6 still hold 179, ": " and the 0 from the X label write, so only
-                ' the address and first letter change for Y, Z and A.
+                ' The loop may send LED data between these writes, so each label write fills
+                ' bytes 1..6 again: 179, the address, the letter, ": " and the 0.
+                BufferOut(1) = 179
                 BufferOut(2) = &HC0
                 BufferOut(3) = Asc("Y")
+                BufferOut(4) = Asc(":")
+                BufferOut(5) = Asc(" ")
+                BufferOut(6) = 0
                 WriteI2CHIDData()
                 I2CGetReady()
 
+                BufferOut(1) = 179
                 BufferOut(2) = &H94
                 BufferOut(3) = Asc("Z")
+                BufferOut(4) = Asc(":")
+                BufferOut(5) = Asc(" ")
+                BufferOut(6) = 0
                 WriteI2CHIDData()
                 I2CGetReady()
 
+                BufferOut(1) = 179
                 BufferOut(2) = &HD4
                 BufferOut(3) = Asc("A")
+                BufferOut(4) = Asc(":")
+                BufferOut(5) = Asc(" ")
+                BufferOut(6) = 0
                 WriteI2CHIDData()
                 I2CGetReady()
 

@@ -139,6 +139,36 @@ Friend Class HostRun
     End Sub
 End Class
 
+' The host's loop, run also while the plug-in pumps window messages in an I2C task, waiting for the
+' board's reply, as the host's loop runs beside the plug-in. A reply still missing after 2 s is
+' given up and the wait released, so that the test fails instead of hanging.
+Friend Class LoopDuringI2CTasks
+    Implements IMessageFilter, IDisposable
+
+    Private ReadOnly Plugin As UCCNCplugin
+    Private ReadOnly Watchdog As Threading.Timer
+    Private Waits As Integer
+
+    Public Sub New(ByVal Plugin As UCCNCplugin)
+        Me.Plugin = Plugin
+        Application.AddMessageFilter(Me)
+        Watchdog = New Threading.Timer(Sub()
+                                           Waits = If(Plugin.bI2CReady, 0, Waits + 1)
+                                           If Waits >= 4 Then Plugin.bI2CReady = True
+                                       End Sub, Nothing, 500, 500)
+    End Sub
+
+    Public Function PreFilterMessage(ByRef m As Message) As Boolean Implements IMessageFilter.PreFilterMessage
+        If Not Plugin.I2CTaskReady Then Plugin.Loop_event()
+        Return False
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Watchdog.Dispose()
+        Application.RemoveMessageFilter(Me)
+    End Sub
+End Class
+
 ' The host reads its Documentation folder from beside its exe. Under dotnet test that exe is the
 ' test host's, so a test that needs the folder runs again in a process of its own, started from
 ' this folder (Main below), where the folder has been copied.

@@ -152,7 +152,7 @@ Public Class PanelTests
 
     <Fact>
     Public Sub I2CLcdAndKeypad()
-        Using host As New HostRun(35)
+        Using host As New HostRun(35), hostLoop As New LoopDuringI2CTasks(host.Plugin)
             host.UC.Xpos = 1.5
             host.UC.Ypos = -2
             host.UC.Apos = 90
@@ -162,8 +162,10 @@ Public Class PanelTests
             Assert.Contains("Discovery: YNNNNNNN OK", host.Log)
             Assert.Contains("|X:    1.5000        |" & vbLf & "|Y:   -2.0000        |" & vbLf & "|Z:    0.0000        |" & vbLf & "|A:   90.0000        |", host.BoardOutput)
             host.UC.Zpos = 0.25
+            host.UC.Xpos = 1234.5
             host.Loops(4)
             Assert.Contains("|Z:    0.2500        |", host.BoardOutput)
+            Assert.Contains("|X: 1234.5000        |", host.BoardOutput)
             HIDDLLInterface.SetKeypad(5)
             host.LoopUntil(Function() host.Log.Contains("GPIOA"))
             HIDDLLInterface.SetKeypad(0)
