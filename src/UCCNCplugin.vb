@@ -467,19 +467,15 @@ Public Class UCCNCplugin
 
         sHTMLCode = ""
         sTemp = Application.StartupPath & "\Documentation\LEDs_by_number.htm"
-        ' Without the file, every entry stays "|" and entry 0 is not set to "(N/A)".
-        If Not My.Computer.FileSystem.FileExists(sTemp) Then
-            MyWait.Close()
-            MyWait.Dispose()
-            Exit Sub
+        ' Without the file, no entry comes from the document; the profile's and entry 0 still do.
+        If My.Computer.FileSystem.FileExists(sTemp) Then
+            ' WebRequest.Create on a local path gives a file request, so this reads the local file.
+            fd = WebRequest.Create(sTemp)
+            resp = fd.GetResponse()
+            stlfd = New StreamReader(resp.GetResponseStream())
+            sHTMLCode = stlfd.ReadToEnd
+            stlfd.Close()
         End If
-
-        ' WebRequest.Create on a local path gives a file request, so this reads the local file.
-        fd = WebRequest.Create(sTemp)
-        resp = fd.GetResponse()
-        stlfd = New StreamReader(resp.GetResponseStream())
-        sHTMLCode = stlfd.ReadToEnd
-        stlfd.Close()
 
         ' Only the first table in the page is parsed.
         iStartNum = InStr(sHTMLCode.ToLower, "<table")
@@ -594,12 +590,12 @@ Public Class UCCNCplugin
     End Function
 
     Public Sub SetDevice()
-        ' Wait for any image update and for the running loop pass to finish, then clear
-        ' OutputEnabled. Loop_event then returns early while the tables below are rebuilt, and
+        ' Clear OutputEnabled, then wait for any image update and for the running loop pass to
+        ' finish. A pass that starts later returns early while the tables below are rebuilt, and
         ' output is enabled again only at the end.
+        OutputEnabled = False
         Do While UpdatingLEDs : Loop
         Do While LoopWorking : Loop
-        OutputEnabled = False
         bI2CEnabled = False
         bI2CInit = False
         bI2CReady = True
