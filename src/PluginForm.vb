@@ -132,7 +132,7 @@ Public Class PluginForm
 
     Public Sub OnPlugged(ByVal pHandle As Integer)
 
-        If ((HIDDLLInterface.hidGetVendorID(pHandle) = &HDA5) And (HIDDLLInterface.hidGetProductID(pHandle) = 2)) Then 'VendorID = 3493, ProductID = 2
+        If ((HIDDLLInterface.hidGetVendorID(pHandle) = UCCNCplugin.VendorID) And (HIDDLLInterface.hidGetProductID(pHandle) = UCCNCplugin.ProductID)) Then
             tmrHide.Enabled = True
             tmrHide.Start()
             Me.Show()
@@ -142,9 +142,9 @@ Public Class PluginForm
     End Sub
     Public Sub OnUnplugged(ByVal pHandle As Integer)
 
-        If ((HIDDLLInterface.hidGetVendorID(pHandle) = &HDA5) And (HIDDLLInterface.hidGetProductID(pHandle) = 2)) Then 'VendorID = 3493, ProductID = 2
+        If ((HIDDLLInterface.hidGetVendorID(pHandle) = UCCNCplugin.VendorID) And (HIDDLLInterface.hidGetProductID(pHandle) = UCCNCplugin.ProductID)) Then
             ' Turns off read notification for the panel's handle once it is removed.
-            HIDDLLInterface.hidSetReadNotify(HIDDLLInterface.hidGetHandle(&HDA5, 2), False)
+            HIDDLLInterface.hidSetReadNotify(HIDDLLInterface.hidGetHandle(UCCNCplugin.VendorID, UCCNCplugin.ProductID), False)
             tmrHide.Enabled = True
             tmrHide.Start()
             Me.Show()
@@ -185,7 +185,7 @@ Public Class PluginForm
                     PluginMain.SetDevice()
 
                     ' Sending &HBF with bI2CInit set means the &HBF reply starts the I2C timer and
-                    ' task 1, and does so only once.
+                    ' the discovery task, and does so only once.
                     If (PluginMain.bI2CEnabled = True) Then
                         'Initialize I2C
                         PluginMain.bI2CInit = True
@@ -218,7 +218,7 @@ Public Class PluginForm
                         tmrI2C.Enabled = True
                         tmrI2C.Start()
 
-                        PluginMain.SetI2CTask(1)
+                        PluginMain.SetI2CTask(UCCNCplugin.I2CTask_Discovery)
 
                     End If
                 Case Else
@@ -352,7 +352,7 @@ Public Class PluginForm
         ' Sends at most one request per tick, and only after the previous reply has arrived. When
         ' no task is pending and the LCD is enabled, it polls GPIOA with &HB6.
         If ((PluginMain.I2CTaskReady = True) AndAlso (PluginMain.bI2CReady = True)) Then
-            If (PluginMain.I2CTask <> 0) Then
+            If (PluginMain.I2CTask <> UCCNCplugin.I2CTask_None) Then
                 PluginMain.I2CTasks()
             Else
                 If (PluginMain.bLCDEnabled = True) Then

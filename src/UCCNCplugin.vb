@@ -1070,7 +1070,7 @@ Public Class UCCNCplugin
 
         Try
             If USBConnected Then
-                HIDDLLInterface.hidWriteEx(VendorID, 2, BufferOut(0)) 'send out the data to the HID device
+                HIDDLLInterface.hidWriteEx(VendorID, ProductID, BufferOut(0)) 'send out the data to the HID device
             Else
                 If MyForm.IsDisposed Then
                     MsgBox("%WTF?")
@@ -1201,7 +1201,7 @@ Public Class UCCNCplugin
                 ' Cleared before each I2C write. I2CGetReady spins until it becomes True again and
                 ' pumps window messages meanwhile.
                 bI2CReady = False
-                HIDDLLInterface.hidWriteEx(VendorID, 2, BufferOut(0)) 'send out the data to the HID device
+                HIDDLLInterface.hidWriteEx(VendorID, ProductID, BufferOut(0)) 'send out the data to the HID device
             Else
                 If MyForm.IsDisposed Then
                     MsgBox("%WTF?")
