@@ -239,7 +239,7 @@ Public Class ConfigForm
                 If (UCCNCplugin.aBit(ID)) Then
                     ' Each bit is written as "value,Y|N,Y|N," and hidden bits as "0,N,N,". Eight
                     ' columns give 24 comma-separated items per row.
-                    sValue = CStr(sValue + aFields(ID).Value.ToString + "," + IIf(aInvert(ID).Checked, "Y", "N") + "," + IIf(aFlash(ID).Checked, "Y", "N") + ",")
+                    sValue = sValue + aFields(ID).Value.ToString + "," + IIf(aInvert(ID).Checked, "Y", "N") + "," + IIf(aFlash(ID).Checked, "Y", "N") + ","
                 Else
                     sValue += "0,N,N,"
                 End If

@@ -37,15 +37,8 @@ Public Class HelpLED
     End Sub
 
     Private Sub dgvLED_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvLED.DoubleClick
-        Dim row As New DataGridViewRow
-        row = dgvLED.CurrentRow
-
-        Dim stringID As String = dgvLED.CurrentRow.Cells("colID").Value.ToString
-
-        Dim intID As Integer = Convert.ToInt32(stringID)
-
         ' NumericUpDown throws if the ID lies outside its Minimum and Maximum.
-        HelpField.Value = intID
+        HelpField.Value = Convert.ToInt32(dgvLED.CurrentRow.Cells("colID").Value.ToString)
         Me.Close()
     End Sub
 

@@ -1039,12 +1039,12 @@ Public Class UCCNCplugin
     End Sub
 
     Public Sub OnPlugged(ByVal pHandle As Integer)
-        If CBool(HIDDLLInterface.hidGetVendorID(pHandle) = VendorID) And CBool(HIDDLLInterface.hidGetProductID(pHandle) = ProductID) Then 'if the devices is plugged in and have the same id as the desired one
+        If HIDDLLInterface.hidGetVendorID(pHandle) = VendorID And HIDDLLInterface.hidGetProductID(pHandle) = ProductID Then 'if the devices is plugged in and have the same id as the desired one
         End If
     End Sub
 
     Public Sub OnUnplugged(ByVal pHandle As Integer)
-        If CBool(HIDDLLInterface.hidGetVendorID(pHandle) = VendorID) And CBool(HIDDLLInterface.hidGetProductID(pHandle) = ProductID) Then 'if the devices is unplugged and have the same id as the desired one
+        If HIDDLLInterface.hidGetVendorID(pHandle) = VendorID And HIDDLLInterface.hidGetProductID(pHandle) = ProductID Then 'if the devices is unplugged and have the same id as the desired one
             HIDDLLInterface.hidSetReadNotify(HIDDLLInterface.hidGetHandle(VendorID, ProductID), False) 'set read notify to false, so, there's no more data available
         End If
     End Sub
