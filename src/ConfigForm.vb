@@ -344,7 +344,7 @@ Public Class ConfigForm
         frm.ShowDialog()
     End Sub
 
-    Private Sub PictureBox1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbInfo.Click
+    Private Sub pbInfo_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles pbInfo.Click
         Dim frm As New About
         frm.ShowDialog()
     End Sub

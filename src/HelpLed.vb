@@ -46,7 +46,7 @@ Public Class HelpLED
     ''' ID cells hold strings, so default sorting would be textual ("10" before "2"); IDs are
     ''' compared as integers instead.
     ''' </summary>
-    Private Sub iSortCompare(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewSortCompareEventArgs) Handles dgvLED.SortCompare
+    Private Sub dgvLED_SortCompare(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewSortCompareEventArgs) Handles dgvLED.SortCompare
         ' Try to sort based on the ID column.
         If e.Column.Name = "colID" Then
             Dim intID1 As Integer = Convert.ToInt32(e.CellValue1.ToString())

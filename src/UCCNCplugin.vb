@@ -156,8 +156,8 @@ Public Class UCCNCplugin
         Try
             ' Turns on Plugins_callstartup for this DLL so Startup_event is called on the next
             ' launch. Any error during shutdown is swallowed.
-            Dim asd As Boolean = Convert.ToBoolean(UC.Readkey("Plugins_callstartup", "UCCNC_USBLED.dll", "False"))
-            If Not asd Then
+            Dim CallStartup As Boolean = Convert.ToBoolean(UC.Readkey("Plugins_callstartup", "UCCNC_USBLED.dll", "False"))
+            If Not CallStartup Then
                 UC.Writekey("Plugins_callstartup", "UCCNC_USBLED.dll", "True")
             End If
             ' Read back as LastDevice in Init_event, with 33 as the default when the key is
@@ -836,7 +836,7 @@ Public Class UCCNCplugin
         Dim ir As Integer
         Dim bi As Byte
         Dim bb As Byte
-        Dim sScr As String
+        Dim sRow As String
 
         ' DeviceType 0 reads no row settings, so aUCLED, aUCInvert and aUCFlash keep their
         ' previous values.
@@ -854,8 +854,8 @@ Public Class UCCNCplugin
                 ' most significant bit. For example, a first triplet "12,Y,N" sets aUCLED to 12
                 ' and adds 128 to the invert byte. The default maps every column to LED 0 with no
                 ' invert or flash.
-                sScr = UC.Readkey("UCCNC_USBLED_config_" & sDeviceType, "Row" & ir.ToString, "0,N,N,0,N,N,0,N,N,0,N,N,0,N,N,0,N,N,0,N,N,0,N,N")
-                Dim sSplit() As String = sScr.Split(",")
+                sRow = UC.Readkey("UCCNC_USBLED_config_" & sDeviceType, "Row" & ir.ToString, "0,N,N,0,N,N,0,N,N,0,N,N,0,N,N,0,N,N,0,N,N,0,N,N")
+                Dim sSplit() As String = sRow.Split(",")
                 bi = 0
                 bb = 0
                 For ii = 0 To ctrCols - 1
@@ -1087,7 +1087,7 @@ Public Class UCCNCplugin
             Application.DoEvents()
         Loop
     End Sub
-    Public Sub SetI2CTask(ByVal tt As Integer)
+    Public Sub SetI2CTask(ByVal iTask As Integer)
         If Not USBConnected Then Exit Sub
         If Not bI2CEnabled Then Exit Sub
         ' Waits until the running task has finished. The request is dropped without a connected
@@ -1095,7 +1095,7 @@ Public Class UCCNCplugin
         Do While I2CTask <> I2CTask_None
             Application.DoEvents()
         Loop
-        I2CTask = tt
+        I2CTask = iTask
     End Sub
 
     Public Sub I2CTasks()
@@ -1138,11 +1138,11 @@ Public Class UCCNCplugin
                 WriteI2CHIDData()
                 I2CGetReady()
 
-                Dim asd As String = "X: "
+                Dim sLabel As String = "X: "
                 BufferOut(1) = 179
                 BufferOut(2) = 128
                 For i = 0 To 2
-                    BufferOut(3 + i) = CByte(Asc(Mid(asd, i + 1, 1)))
+                    BufferOut(3 + i) = CByte(Asc(Mid(sLabel, i + 1, 1)))
                 Next
                 BufferOut(6) = 0
                 WriteI2CHIDData()
